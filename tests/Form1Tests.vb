@@ -16,13 +16,14 @@ Public Class Form1Tests
     Shared Sub New()
         If Directory.Exists(Root) Then Directory.Delete(Root, True)
         Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim home As String = Path.Combine(Root, "home")
         FileIO.FileSystem.CopyDirectory(Path.Combine(bin, "registry"), Path.Combine(Root, "registry"))
         FileIO.FileSystem.CopyFile(Path.Combine(bin, "ESTARTsetup.exe"), Path.Combine(Root, "ESTART", "ESTARTsetup.exe"))
-        Directory.CreateDirectory(Path.Combine(Root, "home"))
+        Directory.CreateDirectory(home)
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Root, "registry"))
-        Environment.SetEnvironmentVariable("HOME", Path.Combine(Root, "home"))
+        Environment.SetEnvironmentVariable("HOME", home)
         ' Mono read HOME once at start, so its user registry in this process is pointed there too.
-        GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler").GetField("user_store", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Path.Combine(Root, "home", ".mono", "registry"))
+        GetType(Registry).Assembly.GetType("Microsoft.Win32.KeyHandler").GetField("user_store", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Path.Combine(home, ".mono", "registry"))
         WindowsName = Registry.GetValue(CurrentVersion, "ProductName", Nothing)
     End Sub
 
