@@ -196,10 +196,9 @@ Public Class Form1
                    "https://www.vendor.example/agreement", MsgBoxStyle.YesNo, "E START アプリ") = Microsoft.VisualBasic.MsgBoxResult.Yes) Then
             Try
 
-                ' The path is built from the current working directory, not the executable's
-                ' folder, so the setup must sit in an ESTART subfolder of whatever directory the
-                ' process was started from.
-                Dim CurDirdetail As String = Environment.CurrentDirectory + "\ESTART\ESTARTsetup.exe"
+                ' The path is built from the executable's folder, not the current working
+                ' directory, so the setup must sit in an ESTART subfolder beside the launcher.
+                Dim CurDirdetail As String = My.Application.Info.DirectoryPath + "\ESTART\ESTARTsetup.exe"
                 p.StartInfo.FileName = CurDirdetail
                 ' /VERYSILENT runs the setup without its own UI, so the confirmation dialog below
                 ' is the only prompt the user sees.

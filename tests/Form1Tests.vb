@@ -8,17 +8,16 @@ Public Class Form1Tests
 
     Const CurrentVersion As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion"
     Shared ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "ESInst.Tests")
+    Shared ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
     Shared ReadOnly WindowsName As Object
     Private ReadOnly Texts As New List(Of String)
 
     ' The run's registry is a temp copy of stubs/registry and its user a temp home, set before Mono's
-    ' registry first reads them; the setup stand-in sits in ESTART under the temp folder.
+    ' registry first reads them.
     Shared Sub New()
         If Directory.Exists(Root) Then Directory.Delete(Root, True)
-        Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
         Dim home As String = Path.Combine(Root, "home")
-        FileIO.FileSystem.CopyDirectory(Path.Combine(bin, "registry"), Path.Combine(Root, "registry"))
-        FileIO.FileSystem.CopyFile(Path.Combine(bin, "ESTARTsetup.exe"), Path.Combine(Root, "ESTART", "ESTARTsetup.exe"))
+        FileIO.FileSystem.CopyDirectory(Path.Combine(Bin, "registry"), Path.Combine(Root, "registry"))
         Directory.CreateDirectory(home)
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Root, "registry"))
         Environment.SetEnvironmentVariable("HOME", home)
@@ -27,7 +26,9 @@ Public Class Form1Tests
         WindowsName = Registry.GetValue(CurrentVersion, "ProductName", Nothing)
     End Sub
 
+    ' Each test starts with the setup stand-in in ESTART beside the program, started from another folder.
     Public Sub New()
+        FileIO.FileSystem.CopyFile(Path.Combine(Bin, "ESTARTsetup.exe"), Path.Combine(Bin, "ESTART", "ESTARTsetup.exe"), True)
         Environment.CurrentDirectory = Root
     End Sub
 
@@ -98,11 +99,11 @@ Public Class Form1Tests
     <InlineData(Nothing, "HKEY_CLASSES_ROOT\CLSID\{2ACECADE-0BC7-4c6f-95CF-A221CC161B52}", "", DialogResult.OK, "既にインストールされています")>
     <InlineData(Nothing, "HKEY_CURRENT_USER\SOFTWARE\OBRELIN INSIGHT\E START App", "", DialogResult.OK, "既にインストールされています")>
     <InlineData(Nothing, "", "", DialogResult.No, "よろしいですか？")>
-    <InlineData(Nothing, "", "home", DialogResult.Yes, "Cannot find the specified file")>
-    Public Sub InstallRefusalLeavesTheWindowOpenWithoutSetup(ByVal productName As String, ByVal presentKey As String, ByVal startIn As String, ByVal answer As DialogResult, ByVal message As String)
+    <InlineData(Nothing, "", "ESTART", DialogResult.Yes, "Cannot find the specified file")>
+    Public Sub InstallRefusalLeavesTheWindowOpenWithoutSetup(ByVal productName As String, ByVal presentKey As String, ByVal removedSetup As String, ByVal answer As DialogResult, ByVal message As String)
         If productName IsNot Nothing Then Registry.SetValue(CurrentVersion, "ProductName", productName)
         If presentKey <> "" Then Registry.SetValue(presentKey, "", "")
-        Environment.CurrentDirectory = Path.Combine(Root, startIn)
+        If removedSetup <> "" Then Directory.Delete(Path.Combine(Bin, removedSetup), True)
         Assert.True(ShowAndClick(My.Forms.Form1.btnInst, answer))
         Assert.Contains(message, Texts.Last())
         Assert.Null(Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\OBRELIN INSIGHT\E START App", "pc", Nothing))
