@@ -161,9 +161,8 @@ Public Class Form1
 
         Try
             OSName = OSCheck()
-            ' Only the first 10 characters of ProductName are compared, e.g. "Windows 10 Pro"
-            ' gives "Windows 10" and passes.
-            If OSName.Substring(0, 10) = "Windows 10" Or OSName.Substring(0, 10) = "Windows 11" Then
+            ' ProductName must begin with "Windows 10" or "Windows 11", e.g. "Windows 10 Pro" passes.
+            If OSName.StartsWith("Windows 10") Or OSName.StartsWith("Windows 11") Then
                 chekon = True
             Else
                 chekon = False
