@@ -211,9 +211,11 @@ Public Class Form1
                 ' If the process cannot start, e.g. the setup file is missing, the message is
                 ' shown and the form stays open for another try.
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly, "E START アプリ")
+                p.Dispose()
                 p = Nothing
                 Exit Sub
             End Try
+            p.Dispose()
             p = Nothing
             MsgBox("E START アプリのインストールが終了しました", MsgBoxStyle.OkOnly, "E START アプリ")
             ' The launcher closes only after a completed run or Cancel.
