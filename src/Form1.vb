@@ -153,7 +153,7 @@ Public Class Form1
     ''' Steps run in a fixed order: OS check, installed check, user confirmation, then setup. Each
     ''' earlier step that fails shows a message and leaves the form open.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInst.Click
+    Private Sub btnInst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnInst.Click
 
         Dim OSName As String
         Dim p As New System.Diagnostics.Process
