@@ -197,8 +197,7 @@ Public Class Form1
 
                 ' The path is built from the executable's folder, not the current working
                 ' directory, so the setup must sit in an ESTART subfolder beside the launcher.
-                Dim CurDirdetail As String = My.Application.Info.DirectoryPath + "\ESTART\ESTARTsetup.exe"
-                p.StartInfo.FileName = CurDirdetail
+                p.StartInfo.FileName = My.Application.Info.DirectoryPath + "\ESTART\ESTARTsetup.exe"
                 ' /VERYSILENT runs the setup without its own UI, so the confirmation dialog below
                 ' is the only prompt the user sees.
                 p.StartInfo.Arguments = "/VERYSILENT /pc=PARTNER_ID /tag=PARTNER_ID__soft"
