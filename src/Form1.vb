@@ -157,15 +157,15 @@ Public Class Form1
 
         Dim OSName As String
         Dim p As New System.Diagnostics.Process
-        Dim chekon As Boolean
+        Dim osSupported As Boolean
 
         Try
             OSName = OSCheck()
             ' ProductName must begin with "Windows 10" or "Windows 11", e.g. "Windows 10 Pro" passes.
             If OSName.StartsWith("Windows 10") Or OSName.StartsWith("Windows 11") Then
-                chekon = True
+                osSupported = True
             Else
-                chekon = False
+                osSupported = False
             End If
 
         Catch ex As Exception
@@ -173,7 +173,7 @@ Public Class Form1
             Exit Sub
         End Try
 
-        If (chekon = False) Then
+        If (osSupported = False) Then
             MsgBox("OSは" + OSName + "。ウインドウズ１０　または　ウインドウズ１１でのみインストールが可能です", MsgBoxStyle.OkOnly, "E START アプリ")
             Exit Sub
         End If
